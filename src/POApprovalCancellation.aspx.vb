@@ -72,6 +72,23 @@ Partial Class PharmacyStore_POApprovalCancellation
                         sResultset.AppendLine("<li><a><span style='color:red'>No Data Found</span></a><li>")
                         sResultset.AppendLine("</Ul>")
                     End If
+                Case "SUPPLIER"
+                    sFilter = " SUC_NAME like '%" & paramData("sFilter").ToUpper.Replace("'", "''") & "%' "
+                    DtIndentDtl = New PharmacyStoreBLL().GetSupplier(paramData("HoCode"), sFilter)
+                    If DtIndentDtl.Rows.Count > 0 Then
+                        sResultset.AppendLine("<Ul style='white-space: nowrap;'>")
+                        Dim i As Integer = 0
+                        For Each drw As DataRow In DtIndentDtl.Rows
+                            If i > 50 Then Exit For
+                            sResultset.AppendLine("<li><a href='javascript:void(0)' onclick=""" + "javascript:InsertSupplier('" + StrConv(drw("SUC_NAME"), VbStrConv.ProperCase) + "','" & drw("SU_CODE") & "');" + """>" & System.Text.RegularExpressions.Regex.Replace(StrConv(drw("SUC_NAME"), VbStrConv.ProperCase), paramData("sFilter").Replace(".", "\."), "<span style='color:red'>" & HttpUtility.HtmlEncode(paramData("sFilter")).Replace("$", "$$") & "</span>", System.Text.RegularExpressions.RegexOptions.IgnoreCase) & "</a></li>")
+                            i = i + 1
+                        Next
+                        sResultset.AppendLine("</Ul>")
+                    Else
+                        sResultset.AppendLine("<Ul>")
+                        sResultset.AppendLine("<li><a><span style='color:red'>No Data Found</span></a><li>")
+                        sResultset.AppendLine("</Ul>")
+                    End If
 
             End Select
             Return sResultset.ToString
