@@ -19,7 +19,7 @@ fi
 
 dotnet build src/App.vbproj -nologo -v q
 
-for p in "$RUN"/*.pid; do [ -f "$p" ] && kill "$(cat "$p")" 2>/dev/null; rm -f "$p"; done
+for p in "$RUN"/*.pid; do kill "$(cat "$p" 2>/dev/null)" 2>/dev/null || true; rm -f "$p"; done
 sleep 1
 cat > "$RUN/nginx.conf" <<EOF
 user root;
