@@ -1,5 +1,5 @@
-<%@ Page Language="VB" %>
 <%-- Stand-in for the hospital system's sign-in: no passwords; it puts the user the form names into the session and returns to the page that sent here. --%>
+<%@ Page Language="VB" %>
 <script runat="server">
     Sub Page_Load()
         If Request.HttpMethod = "POST" Then
