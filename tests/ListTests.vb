@@ -1,7 +1,7 @@
 Public Class ListTests
     <Fact>
     Public Sub WithoutSessionThePageRedirectsToSignIn()
-        Dim response = New HttpClient().GetAsync("http://127.0.0.1:8080/" & Browser.PagePath).Result
+        Dim response = New Browser().Client.GetAsync(Browser.PagePath).Result
         Assert.Contains("/stubs/Login.aspx?ReturnUrl=", response.RequestMessage.RequestUri.ToString())
     End Sub
 
