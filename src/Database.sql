@@ -25,7 +25,7 @@ insert into supplier values ('SU1', 'H1', 'MEDICO DISTRIBUTORS'), ('SU2', 'H1', 
 insert into users values ('U1', 'ANITA'), ('U2', 'RAVI');
 insert into user_menu values ('H1', 'U1', 'PS', 'ALLOW_STORE_SELECTION_POAPPROVAL');
 insert into tax values ('T1', 'GST 5%'), ('T2', 'GST 12%');
-insert into item values ('I1', 'PCM500', 'PARACETAMOL 500MG TABLET', 'STRIP', 'STRIP'), ('I2', 'AMX250', 'AMOXICILLIN 250MG CAPSULE', 'STRIP', 'STRIP'),
+insert into item values ('I1', 'PCM500', 'PARACETAMOL 500MG TABLET', 'STRIP', 'STRIP'), ('I2', 'AMX250', 'AMOXICILLIN 250MG CAPSULE 10''S', 'STRIP', 'STRIP'),
   ('I3', 'NS500', 'SODIUM CHLORIDE 0.9% INFUSION 500ML BOTTLE', 'BOTTLE', 'BOTTLE');
 
 insert into po_head values

@@ -109,8 +109,11 @@ Partial Class PharmacyStore_POApprovalCancellation
                 Dim sResultSet As String = ""
                 Dim sCode = ""
                 Dim strItemDesc As String = ""
+                If Len(HttpContext.Current.Session("UserCode")) <= 0 Then
+                    Return "<div style='margin-top:10px' class='cssNoContent'>" & "Session Expired" & "</div>"
+                End If
 
-                Dt = GLBLL.GetPOINDetl(paramData("pocslno"), paramData("hocode"))
+                Dt = GLBLL.GetPOINDetl(paramData("pocslno"), HttpContext.Current.Session("HoCode"))
 
                 If Not IsNothing(Dt) AndAlso Dt.Rows.Count > 0 Then
                     sResultSet = "<table id='tblIssItem' class='CommonTable' style='width:100%;height:100%;colour:black; border:none;font-size: 16px;'>"
@@ -191,7 +194,7 @@ Partial Class PharmacyStore_POApprovalCancellation
                                 sCode = StrConv(.Rows(i)("ITC_DESC"), VbStrConv.ProperCase)
                                 strItemDesc = StrConv(.Rows(i)("ITC_DESC"), VbStrConv.ProperCase)
                             End If
-                            sResultSet &= "<td style='border: none;' title='" & sCode & "'>" & strItemDesc & "</td> "
+                            sResultSet &= "<td style='border: none;' title='" & HttpUtility.HtmlEncode(sCode) & "'>" & HttpUtility.HtmlEncode(strItemDesc) & "</td> "
                             sResultSet &= "<td style='border: none;' align='right' >" & IIf(IsDBNull(.Rows(i)("PDN_QTY")), "", FormatNumber(.Rows(i)("PDN_QTY"), paramData("QtyDecimal"), TriState.UseDefault, TriState.UseDefault, TriState.False)) & "</td>"
                             sResultSet &= "<td style='border: none;' >" & IIf(IsDBNull(.Rows(i)("ITC_PURTYPE")), "", .Rows(i)("ITC_PURTYPE")) & "  </td>"
                             sResultSet &= "<td style='border: none;' align='right' >" & IIf(IsDBNull(.Rows(i)("PDN_FREE")), "", FormatNumber(.Rows(i)("PDN_FREE"), paramData("QtyDecimal"), TriState.UseDefault, TriState.UseDefault, TriState.False)) & "  </td>"
@@ -202,7 +205,7 @@ Partial Class PharmacyStore_POApprovalCancellation
                             sResultSet &= "<td style='border: none;' align='right' >" & IIf(IsDBNull(.Rows(i)("PDN_TAXAMT")), "", FormatNumber(.Rows(i)("PDN_TAXAMT"), paramData("QtyDecimal"), TriState.UseDefault, TriState.UseDefault, TriState.False)) & " </td>"
                             sResultSet &= "<td style='border: none;'>" & IIf(IsDBNull(.Rows(i)("TXC_DESC")), "", .Rows(i)("TXC_DESC")) & " </td>"
                             sResultSet &= "<td style='border: none;' align='right' >" & IIf(IsDBNull(.Rows(i)("PDN_VALUE")), "", FormatNumber(.Rows(i)("PDN_VALUE"), paramData("QtyDecimal"), TriState.UseDefault, TriState.UseDefault, TriState.False)) & "</td>"
-                            sResultSet &= "<td style='border: none;'><img src='../Img/view.png' title='View Last Three Purchases' alt='' class='GetItem' data-itemCode='" & .Rows(i)("IT_CODE") & "' data-itemName='" & .Rows(i)("ITC_DESC") & "'>" & "</td>"
+                            sResultSet &= "<td style='border: none;'><img src='../Img/view.png' title='View Last Three Purchases' alt='' class='GetItem' data-itemCode='" & .Rows(i)("IT_CODE") & "' data-itemName='" & HttpUtility.HtmlEncode(.Rows(i)("ITC_DESC")) & "'>" & "</td>"
                             sResultSet &= "</tr>"
                         End With
                     Next
@@ -236,6 +239,9 @@ Partial Class PharmacyStore_POApprovalCancellation
                 Dim GLBLL As New IndentPreparationBLL
                 Dim Dt As New DataTable
                 Dim sb As New System.Text.StringBuilder
+                If Len(HttpContext.Current.Session("UserCode")) <= 0 Then
+                    Return "<div style='margin-top:10px' class='cssNoContent'>" & "Session Expired" & "</div>"
+                End If
                 Dt = GLBLL.GetlastThreePurchaseDetails(ItmCode)
                 If Not IsNothing(Dt) Then
                     If Dt.Rows.Count > 0 Then

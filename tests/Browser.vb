@@ -4,10 +4,10 @@ Public Class Browser
     Public ReadOnly Client As New HttpClient(New HttpClientHandler With {.CookieContainer = New CookieContainer}) With {.BaseAddress = New Uri("http://127.0.0.1:8080/")}
     Public Html As String
 
-    Public Shared Function SignedIn(Optional userCode As String = "U1", Optional storeCode As String = "S1") As Browser
+    Public Shared Function SignedIn(Optional userCode As String = "U1", Optional storeCode As String = "S1", Optional hoCode As String = "H1") As Browser
         Dim b As New Browser
         b.Html = b.Send("stubs/Login.aspx?ReturnUrl=/" & PagePath, New FormUrlEncodedContent(New Dictionary(Of String, String) From {
-            {"UserCode", userCode}, {"UserName", userCode}, {"HoCode", "H1"}, {"StoreCounter", storeCode}}))
+            {"UserCode", userCode}, {"UserName", userCode}, {"HoCode", hoCode}, {"StoreCounter", storeCode}}))
         Return b
     End Function
 
