@@ -63,7 +63,7 @@ Partial Class PharmacyStore_POApprovalCancellation
                         Dim i As Integer = 0
                         For Each drw As DataRow In DtIndentDtl.Rows
                             If i > 50 Then Exit For
-                            sResultset.AppendLine("<li><a href='javascript:void(0)' onclick=""" + "javascript:InsertStore('" + StrConv(drw("PSC_DESC"), VbStrConv.ProperCase) + "','" & drw("ST_CODE") & "');" + """>" & System.Text.RegularExpressions.Regex.Replace(StrConv(drw("PSC_DESC"), VbStrConv.ProperCase), paramData("sFilter").Replace(".", "\."), "<span style='color:red'>" & HttpUtility.HtmlEncode(paramData("sFilter")).Replace("$", "$$") & "</span>", System.Text.RegularExpressions.RegexOptions.IgnoreCase) & "</a></li>")
+                            sResultset.AppendLine("<li><a href='javascript:void(0)' onclick=""" + "javascript:InsertStore('" + StrConv(drw("PSC_DESC"), VbStrConv.ProperCase) + "','" & drw("ST_CODE") & "');" + """>" & System.Text.RegularExpressions.Regex.Replace(StrConv(drw("PSC_DESC"), VbStrConv.ProperCase), System.Text.RegularExpressions.Regex.Escape(paramData("sFilter")), "<span style='color:red'>" & HttpUtility.HtmlEncode(paramData("sFilter")).Replace("$", "$$") & "</span>", System.Text.RegularExpressions.RegexOptions.IgnoreCase) & "</a></li>")
                             i = i + 1
                         Next
                         sResultset.AppendLine("</Ul>")
@@ -80,7 +80,7 @@ Partial Class PharmacyStore_POApprovalCancellation
                         Dim i As Integer = 0
                         For Each drw As DataRow In DtIndentDtl.Rows
                             If i > 50 Then Exit For
-                            sResultset.AppendLine("<li><a href='javascript:void(0)' onclick=""" + "javascript:InsertSupplier('" + StrConv(drw("SUC_NAME"), VbStrConv.ProperCase) + "','" & drw("SU_CODE") & "');" + """>" & System.Text.RegularExpressions.Regex.Replace(StrConv(drw("SUC_NAME"), VbStrConv.ProperCase), paramData("sFilter").Replace(".", "\."), "<span style='color:red'>" & HttpUtility.HtmlEncode(paramData("sFilter")).Replace("$", "$$") & "</span>", System.Text.RegularExpressions.RegexOptions.IgnoreCase) & "</a></li>")
+                            sResultset.AppendLine("<li><a href='javascript:void(0)' onclick=""" + "javascript:InsertSupplier('" + StrConv(drw("SUC_NAME"), VbStrConv.ProperCase) + "','" & drw("SU_CODE") & "');" + """>" & System.Text.RegularExpressions.Regex.Replace(StrConv(drw("SUC_NAME"), VbStrConv.ProperCase), System.Text.RegularExpressions.Regex.Escape(paramData("sFilter")), "<span style='color:red'>" & HttpUtility.HtmlEncode(paramData("sFilter")).Replace("$", "$$") & "</span>", System.Text.RegularExpressions.RegexOptions.IgnoreCase) & "</a></li>")
                             i = i + 1
                         Next
                         sResultset.AppendLine("</Ul>")
@@ -225,6 +225,8 @@ Partial Class PharmacyStore_POApprovalCancellation
                 End If
                 Return sResultSet.ToString
             Catch ex As Exception
+                Dim Objgen As New GenFunction
+                Objgen.AddToLogFile("Method : " & System.Reflection.MethodBase.GetCurrentMethod.Name & " , Exception: " & ex.Message & " Exception Path : " & HttpContext.Current.Request.RawUrl, ex, "", "")
                 Return ""
             End Try
         Finally
@@ -301,6 +303,8 @@ Partial Class PharmacyStore_POApprovalCancellation
                 End If
                 Return sb.ToString
             Catch ex As Exception
+                Dim Objgen As New GenFunction
+                Objgen.AddToLogFile("Method : " & System.Reflection.MethodBase.GetCurrentMethod.Name & " , Exception: " & ex.Message & " Exception Path : " & HttpContext.Current.Request.RawUrl, ex, "", "")
                 Return ""
             End Try
         Finally
@@ -376,9 +380,9 @@ Partial Class PharmacyStore_POApprovalCancellation
 
             rsltCode = New Object
             Gen = New GenFunction
-            sFilePath = System.Environment.GetCommandLineArgs(0)
+            sFilePath = Request.Path
             sFileName = System.IO.Path.GetFileName(sFilePath)
-            sUsercode = Environment.UserName
+            sUsercode = Session("UserCode")
             sClientIP = Gen.GetClientIPAddress()
 
             With rptPOApprovedSearch
