@@ -67,7 +67,4 @@ Namespace Cylaza.Sysatro.CAS.Core
                             "from purchase_receipt r join supplier s on s.su_code = r.su_code join item i on i.it_code = r.it_code where r.it_code = @p0 order by r.grn_date desc limit 3", itemCode)
         End Function
     End Class
-
-    Public Class LabResultBLL
-    End Class
 End Namespace

@@ -40,12 +40,10 @@ Partial Class PharmacyStore_POApprovalCancellation
 
     <WebMethod()>
     Public Shared Function LoadAjax(ByVal paramData As Dictionary(Of String, String)) As String
-        Dim GLBLL As New LabResultBLL
         Dim DtIndentDtl As New DataTable
 
         Dim sResultset As New Text.StringBuilder("")
         Dim sFilter As String = ""
-        Dim EntName = ""
 
         Try
             If Len(HttpContext.Current.Session("UserCode")) <= 0 Then
@@ -223,7 +221,7 @@ Partial Class PharmacyStore_POApprovalCancellation
                 Else
                     sResultSet = "<div style='margin-top:10px' class='cssNoContent'>" & "Item Details Not Found." & "</div>"
                 End If
-                Return sResultSet.ToString
+                Return sResultSet
             Catch ex As Exception
                 Dim Objgen As New GenFunction
                 Objgen.AddToLogFile("Method : " & System.Reflection.MethodBase.GetCurrentMethod.Name & " , Exception: " & ex.Message & " Exception Path : " & HttpContext.Current.Request.RawUrl, ex, "", "")
@@ -321,7 +319,6 @@ Partial Class PharmacyStore_POApprovalCancellation
             Dim Dt As New DataTable
             Dim FrmDate, ToDate
             Dim Storeselcnt
-            Dim STR As String
             Dim sSupplierCode As String = hidSuCode.Value.Trim()
 
             If txtFrmDate.Value.Trim.Length > 0 Then
@@ -347,7 +344,6 @@ Partial Class PharmacyStore_POApprovalCancellation
             End If
 
             Storeselcnt = Session("StoreCounter")
-            STR = ""
 
             Dt = New PharmacyStoreBLL().POApprovedList(FrmDate, ToDate, Storeselcnt, Session("HoCode"), sSupplierCode)
             If Dt.Rows.Count > 0 Then
@@ -366,11 +362,8 @@ Partial Class PharmacyStore_POApprovalCancellation
     Protected Sub btnSave_ServerClick(sender As Object, e As EventArgs) Handles btnSave.ServerClick
         Try
             Dim chkEnabled As Boolean = False
-            Dim DT As New DataTable
             Dim Gen As GenFunction
             Dim bll As New PharmacyStoreBLL
-
-            Dim spl_handling() = New String(100) {}
 
             Dim popprove As POApprove
             Dim rsltCode As Object
@@ -378,7 +371,6 @@ Partial Class PharmacyStore_POApprovalCancellation
             Dim polist As New List(Of POApprove)
             Dim sFilePath, sFileName, sUsercode, sClientIP As String
 
-            rsltCode = New Object
             Gen = New GenFunction
             sFilePath = Request.Path
             sFileName = System.IO.Path.GetFileName(sFilePath)
@@ -425,8 +417,6 @@ Partial Class PharmacyStore_POApprovalCancellation
     Sub LoadRights()
         Dim Menubll As New MenuBLL
         Dim dt As New DataTable
-        Dim str As New StringBuilder
-        Dim usermenu As String = ""
         dt = Menubll.GetUserMenuData(Session("HoCode"), Session("UserCode"), Session("UserName"), "PS", "S", "")
         If dt.Select("CMENU_UNIQUEID='ALLOW_STORE_SELECTION_POAPPROVAL'").Count > 0 Then
             spnStoreselect.Visible = True
