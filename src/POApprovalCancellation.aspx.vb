@@ -23,10 +23,10 @@ Partial Class PharmacyStore_POApprovalCancellation
             If Not IsPostBack Then
                 txtFrmDate.Value = Date.Now.AddMonths(-1).ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture)
                 txtToDate.Value = Date.Now.ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture)
-                Dim DtSettdt = New PharmacyStoreBLL().GetInventorySettingsForHospital
+                Dim DtSettings = New PharmacyStoreBLL().GetInventorySettingsForHospital
 
-                QtyDecimal = DtSettdt.Rows(0)("HON_DECIMAL")
-                invdecimal = DtSettdt.Rows(0)("HON_INVENTORYDECIMAL")
+                QtyDecimal = DtSettings.Rows(0)("HON_DECIMAL")
+                invdecimal = DtSettings.Rows(0)("HON_INVENTORYDECIMAL")
                 SearchBtn_ServerClick(Nothing, Nothing)
             End If
             ScriptManager.RegisterClientScriptBlock(Page, Me.GetType(), "getscript", "setPageNation(); pageHeight();", True)
@@ -40,7 +40,7 @@ Partial Class PharmacyStore_POApprovalCancellation
 
     <WebMethod()>
     Public Shared Function LoadAjax(ByVal paramData As Dictionary(Of String, String)) As String
-        Dim DtIndentDtl As New DataTable
+        Dim Dt As New DataTable
 
         Dim sResultset As New Text.StringBuilder("")
         Dim sFilter As String = ""
@@ -55,11 +55,11 @@ Partial Class PharmacyStore_POApprovalCancellation
             Select Case paramData("Type")
                 Case "STORE"
                     sFilter = " PSC_DESC like '%" & paramData("sFilter").ToUpper.Replace("'", "''") & "%' "
-                    DtIndentDtl = New PharmacyStoreBLL().GetStore(paramData("HoCode"), "", sFilter, "")
-                    If DtIndentDtl.Rows.Count > 0 Then
+                    Dt = New PharmacyStoreBLL().GetStore(paramData("HoCode"), "", sFilter, "")
+                    If Dt.Rows.Count > 0 Then
                         sResultset.AppendLine("<Ul style='white-space: nowrap;'>")
                         Dim i As Integer = 0
-                        For Each drw As DataRow In DtIndentDtl.Rows
+                        For Each drw As DataRow In Dt.Rows
                             If i > 50 Then Exit For
                             sResultset.AppendLine("<li><a href='javascript:void(0)' onclick=""" + "javascript:InsertStore('" + StrConv(drw("PSC_DESC"), VbStrConv.ProperCase) + "','" & drw("ST_CODE") & "');" + """>" & System.Text.RegularExpressions.Regex.Replace(StrConv(drw("PSC_DESC"), VbStrConv.ProperCase), System.Text.RegularExpressions.Regex.Escape(paramData("sFilter")), "<span style='color:red'>" & HttpUtility.HtmlEncode(paramData("sFilter")).Replace("$", "$$") & "</span>", System.Text.RegularExpressions.RegexOptions.IgnoreCase) & "</a></li>")
                             i = i + 1
@@ -72,11 +72,11 @@ Partial Class PharmacyStore_POApprovalCancellation
                     End If
                 Case "SUPPLIER"
                     sFilter = " SUC_NAME like '%" & paramData("sFilter").ToUpper.Replace("'", "''") & "%' "
-                    DtIndentDtl = New PharmacyStoreBLL().GetSupplier(paramData("HoCode"), sFilter)
-                    If DtIndentDtl.Rows.Count > 0 Then
+                    Dt = New PharmacyStoreBLL().GetSupplier(paramData("HoCode"), sFilter)
+                    If Dt.Rows.Count > 0 Then
                         sResultset.AppendLine("<Ul style='white-space: nowrap;'>")
                         Dim i As Integer = 0
-                        For Each drw As DataRow In DtIndentDtl.Rows
+                        For Each drw As DataRow In Dt.Rows
                             If i > 50 Then Exit For
                             sResultset.AppendLine("<li><a href='javascript:void(0)' onclick=""" + "javascript:InsertSupplier('" + StrConv(drw("SUC_NAME"), VbStrConv.ProperCase) + "','" & drw("SU_CODE") & "');" + """>" & System.Text.RegularExpressions.Regex.Replace(StrConv(drw("SUC_NAME"), VbStrConv.ProperCase), System.Text.RegularExpressions.Regex.Escape(paramData("sFilter")), "<span style='color:red'>" & HttpUtility.HtmlEncode(paramData("sFilter")).Replace("$", "$$") & "</span>", System.Text.RegularExpressions.RegexOptions.IgnoreCase) & "</a></li>")
                             i = i + 1
@@ -102,16 +102,16 @@ Partial Class PharmacyStore_POApprovalCancellation
 
         Try
             Try
-                Dim GLBLL As New PharmacyStoreBLL
+                Dim bll As New PharmacyStoreBLL
                 Dim Dt As New DataTable
                 Dim sResultSet As String = ""
-                Dim sCode = ""
+                Dim strFullItemDesc = ""
                 Dim strItemDesc As String = ""
                 If Len(HttpContext.Current.Session("UserCode")) <= 0 Then
                     Return "<div style='margin-top:10px' class='cssNoContent'>" & "Session Expired" & "</div>"
                 End If
 
-                Dt = GLBLL.GetPOINDetl(paramData("pocslno"), HttpContext.Current.Session("HoCode"))
+                Dt = bll.GetPOINDetl(paramData("pocslno"), HttpContext.Current.Session("HoCode"))
 
                 If Not IsNothing(Dt) AndAlso Dt.Rows.Count > 0 Then
                     sResultSet = "<table id='tblIssItem' class='CommonTable' style='width:100%;height:100%;colour:black; border:none;font-size: 16px;'>"
@@ -186,13 +186,13 @@ Partial Class PharmacyStore_POApprovalCancellation
                             sResultSet &= "<td style='border: none;'>" & IIf(IsDBNull(.Rows(i)("ITC_ALIAS")), "", .Rows(i)("ITC_ALIAS").ToString.Replace("'", "")) & "</td> "
                             'For Long Product Name
                             If Len(StrConv(.Rows(i)("ITC_DESC"), VbStrConv.ProperCase)) > 30 Then
-                                sCode = StrConv(.Rows(i)("ITC_DESC"), VbStrConv.ProperCase)
+                                strFullItemDesc = StrConv(.Rows(i)("ITC_DESC"), VbStrConv.ProperCase)
                                 strItemDesc = Left(StrConv(.Rows(i)("ITC_DESC"), VbStrConv.ProperCase), 27) & "..."
                             Else
-                                sCode = StrConv(.Rows(i)("ITC_DESC"), VbStrConv.ProperCase)
+                                strFullItemDesc = StrConv(.Rows(i)("ITC_DESC"), VbStrConv.ProperCase)
                                 strItemDesc = StrConv(.Rows(i)("ITC_DESC"), VbStrConv.ProperCase)
                             End If
-                            sResultSet &= "<td style='border: none;' title='" & HttpUtility.HtmlEncode(sCode) & "'>" & HttpUtility.HtmlEncode(strItemDesc) & "</td> "
+                            sResultSet &= "<td style='border: none;' title='" & HttpUtility.HtmlEncode(strFullItemDesc) & "'>" & HttpUtility.HtmlEncode(strItemDesc) & "</td> "
                             sResultSet &= "<td style='border: none;' align='right' >" & IIf(IsDBNull(.Rows(i)("PDN_QTY")), "", FormatNumber(.Rows(i)("PDN_QTY"), paramData("QtyDecimal"), TriState.UseDefault, TriState.UseDefault, TriState.False)) & "</td>"
                             sResultSet &= "<td style='border: none;' >" & IIf(IsDBNull(.Rows(i)("ITC_PURTYPE")), "", .Rows(i)("ITC_PURTYPE")) & "  </td>"
                             sResultSet &= "<td style='border: none;' align='right' >" & IIf(IsDBNull(.Rows(i)("PDN_FREE")), "", FormatNumber(.Rows(i)("PDN_FREE"), paramData("QtyDecimal"), TriState.UseDefault, TriState.UseDefault, TriState.False)) & "  </td>"
@@ -236,13 +236,13 @@ Partial Class PharmacyStore_POApprovalCancellation
     Public Shared Function lastThreePurchaseDetails(ByVal ItmCode As String, ItemName As String, QtyRound As Integer, RateRound As Integer) As String
         Try
             Try
-                Dim GLBLL As New IndentPreparationBLL
+                Dim bll As New IndentPreparationBLL
                 Dim Dt As New DataTable
                 Dim sb As New System.Text.StringBuilder
                 If Len(HttpContext.Current.Session("UserCode")) <= 0 Then
                     Return "<div style='margin-top:10px' class='cssNoContent'>" & "Session Expired" & "</div>"
                 End If
-                Dt = GLBLL.GetlastThreePurchaseDetails(ItmCode)
+                Dt = bll.GetlastThreePurchaseDetails(ItmCode)
                 If Not IsNothing(Dt) Then
                     If Dt.Rows.Count > 0 Then
                         sb.Append("<div>")
